@@ -1,0 +1,20 @@
+-- The TPR chart's database (SQLite): real numbers are DOUBLE, dates DATETIME; a reading not taken is 0.
+CREATE TABLE Hospital (HospitalName TEXT, HospitalAddress1 TEXT, HospitalAddress2 TEXT, HospitalAddress3 TEXT, HospitalAddress4 TEXT, HospitalPhone TEXT, HospitalEmail TEXT);
+CREATE TABLE Patient (PT_NO TEXT PRIMARY KEY, PatientName TEXT, Sex TEXT, PTD_DOB DATETIME, address1 TEXT, address2 TEXT, address3 TEXT, REGION TEXT);
+CREATE TABLE InPatient (IP_NO TEXT PRIMARY KEY, PT_NO TEXT REFERENCES Patient, AdmitDate DATETIME, BedNo TEXT);
+CREATE TABLE LabResult (PT_NO TEXT REFERENCES Patient, tsc_pdcodesub TEXT, tsn_result DOUBLE, Tsc_units TEXT, BMD_COLL DATETIME);
+CREATE TABLE IPVitalSigns (IP_NO TEXT REFERENCES InPatient, VTD_DATE DATETIME,
+    Temperature DOUBLE NOT NULL DEFAULT 0, Pulse DOUBLE NOT NULL DEFAULT 0, Respiration DOUBLE NOT NULL DEFAULT 0,
+    SBP DOUBLE NOT NULL DEFAULT 0, DBP DOUBLE NOT NULL DEFAULT 0, SPO2 DOUBLE NOT NULL DEFAULT 0, PCO2 DOUBLE NOT NULL DEFAULT 0,
+    ETCO2 DOUBLE NOT NULL DEFAULT 0, HCO3 DOUBLE NOT NULL DEFAULT 0, CVP DOUBLE NOT NULL DEFAULT 0, PH DOUBLE NOT NULL DEFAULT 0,
+    FHS DOUBLE NOT NULL DEFAULT 0, RBS DOUBLE NOT NULL DEFAULT 0);
+
+-- The hospital's settings: the lab test codes of the MELD score and the unit of temperature ('F' or 'C').
+CREATE TABLE HospitalSettings (MeldCreatinine TEXT, MeldBilirubin TEXT, MeldINR TEXT, MeldSodium TEXT, DefaultUnitOfTemp TEXT);
+INSERT INTO HospitalSettings VALUES ('CREAT', 'TBIL', 'INR', 'NA', 'F');
+
+-- The panic limits of the vital signs; the temperature's in the unit above. 0 is no limit.
+CREATE TABLE VitalPanicLimits (TEMP_PANIC_MIN DOUBLE, TEMP_PANIC_MAX DOUBLE, PULSE_PANIC_MIN DOUBLE, PULSE_PANIC_MAX DOUBLE,
+    RESP_PANIC_MIN DOUBLE, RESP_PANIC_MAX DOUBLE, SBP_PANIC_MIN DOUBLE, SBP_PANIC_MAX DOUBLE, DBP_PANIC_MIN DOUBLE, DBP_PANIC_MAX DOUBLE,
+    SPO2_PANIC_MIN DOUBLE, SPO2_PANIC_MAX DOUBLE);
+INSERT INTO VitalPanicLimits VALUES (95, 100.4, 50, 120, 10, 24, 90, 160, 50, 100, 92, 100);
