@@ -11,10 +11,10 @@ CREATE TABLE IPVitalSigns (IP_NO TEXT REFERENCES InPatient, VTD_DATE DATETIME,
 
 -- The hospital's settings: the lab test codes of the MELD score and the unit of temperature ('F' or 'C').
 CREATE TABLE HospitalSettings (MeldCreatinine TEXT, MeldBilirubin TEXT, MeldINR TEXT, MeldSodium TEXT, DefaultUnitOfTemp TEXT);
-INSERT INTO HospitalSettings VALUES ('CREAT', 'TBIL', 'INR', 'NA', 'F');
+INSERT INTO HospitalSettings VALUES ('CREAT', 'TBIL', 'INR', 'NA', 'C');
 
 -- The panic limits of the vital signs; the temperature's in the unit above. 0 is no limit.
 CREATE TABLE VitalPanicLimits (TEMP_PANIC_MIN DOUBLE, TEMP_PANIC_MAX DOUBLE, PULSE_PANIC_MIN DOUBLE, PULSE_PANIC_MAX DOUBLE,
     RESP_PANIC_MIN DOUBLE, RESP_PANIC_MAX DOUBLE, SBP_PANIC_MIN DOUBLE, SBP_PANIC_MAX DOUBLE, DBP_PANIC_MIN DOUBLE, DBP_PANIC_MAX DOUBLE,
     SPO2_PANIC_MIN DOUBLE, SPO2_PANIC_MAX DOUBLE);
-INSERT INTO VitalPanicLimits VALUES (95, 100.4, 50, 120, 10, 24, 90, 160, 50, 100, 92, 100);
+INSERT INTO VitalPanicLimits VALUES (35, 38, 50, 120, 10, 24, 90, 160, 50, 100, 92, 100);
