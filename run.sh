@@ -25,7 +25,7 @@ install() {
 
 # The precompiled site: the site's files, App.dll, the view's libraries and the database.
 build_site() {
-  dotnet build src/App.vbproj -c Release -nologo -v q
+  dotnet build src/App.vbproj -c Release -nologo -v q -clp:ErrorsOnly
   mkdir -p "$site/bin" "$site/Scripts" "$site/jqueryui/css/cupertino" "$site/CSS"
   cp -r src/Site/. "$site/"
   cp src/bin/Release/net48/App.dll "$site/bin/"
