@@ -56,7 +56,7 @@ case "${1:-}" in
     install; build_site
     log=$root/out/test.trx
     set +e
-    dotnet test tests/App.Tests.vbproj -nologo --logger "trx;LogFileName=$log"; status=$?
+    dotnet test tests/App.Tests.vbproj -c Release -nologo --logger "trx;LogFileName=$log"; status=$?
     set -e
     passed=$(grep -o 'passed="[0-9]*"' "$log" | head -1 | tr -dc 0-9)
     failed=$(grep -o 'failed="[0-9]*"' "$log" | head -1 | tr -dc 0-9)
