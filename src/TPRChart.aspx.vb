@@ -192,7 +192,7 @@ Public Class EMR_TPRChart
                 strhtml += "<tr>"
                 strhtml += "<td width='10%' bgcolor='#F5F5F5'>Patient Name</td>"
                 If Not IsDBNull(dtPatientInfo.Rows(0)("PatientName")) Then
-                    strhtml += "<td width='37%' class='PatientDetails'><strong>" & StrConv(dtPatientInfo.Rows(0)("PatientName").ToString, VbStrConv.ProperCase) & "</strong></td>"
+                    strhtml += "<td width='37%' class='PatientDetails'><strong>" & HttpUtility.HtmlEncode(StrConv(dtPatientInfo.Rows(0)("PatientName").ToString, VbStrConv.ProperCase)) & "</strong></td>"
                 Else
                     strhtml += "<td width='37%'><strong></strong></td>"
                 End If
@@ -206,7 +206,7 @@ Public Class EMR_TPRChart
                 strhtml += " <tr>"
                 strhtml += "<td bgcolor='#F5F5F5' class='style1'>Address</td>"
                 If Not IsDBNull(dtPatientInfo.Rows(0)("address1")) Then
-                    strhtml += " <td class='PatientDetails'><strong>" & dtPatientInfo.Rows(0)("address1") & "</strong></td>"
+                    strhtml += " <td class='PatientDetails'><strong>" & HttpUtility.HtmlEncode(dtPatientInfo.Rows(0)("address1")) & "</strong></td>"
                 Else
                     strhtml += " <td><strong></strong></td>"
                 End If
@@ -220,13 +220,13 @@ Public Class EMR_TPRChart
                 strhtml += " <tr>"
                 strhtml += "<td bgcolor='#F5F5F5' class='style1'></td>"
                 If Not IsDBNull(dtPatientInfo.Rows(0)("address2")) Then
-                    strhtml += "<td class='PatientDetails'><strong>" & dtPatientInfo.Rows(0)("address2") & IIf(dtPatientInfo.Rows(0)("address3") = "", "", "," & dtPatientInfo.Rows(0)("address3")) & "</strong></td>"
+                    strhtml += "<td class='PatientDetails'><strong>" & HttpUtility.HtmlEncode(dtPatientInfo.Rows(0)("address2") & IIf(dtPatientInfo.Rows(0)("address3").ToString = "", "", "," & dtPatientInfo.Rows(0)("address3"))) & "</strong></td>"
                 Else
                     strhtml += "<td><strong></strong></td>"
                 End If
                 strhtml += "<td bgcolor='#F5F5F5'>Bed</td>"
                 If Not IsDBNull(dtPatientInfo.Rows(0)("BedNo")) Then
-                    strhtml += " <td class='PatientDetails'><strong>" & dtPatientInfo.Rows(0)("BedNo") & "</strong></td>"
+                    strhtml += " <td class='PatientDetails'><strong>" & HttpUtility.HtmlEncode(dtPatientInfo.Rows(0)("BedNo")) & "</strong></td>"
                 Else
                     strhtml += " <td><strong></strong></td>"
                 End If
@@ -237,7 +237,7 @@ Public Class EMR_TPRChart
                 dtPatientAdmList = PatientBLL.GetPatientList("PT_NO='" & Request("Pt_No").ToString().Replace("'", "''") & "'")
                 strhtml += "<tr>"
                 strhtml += "<td bgcolor='#F5F5F5'>Region</td>"
-                strhtml += "<td class='PatientDetails'><strong>" & IIf(IsDBNull(dtPatientAdmList.Rows(0)("REGION")), "", dtPatientAdmList.Rows(0)("REGION")) & "</strong></td>"
+                strhtml += "<td class='PatientDetails'><strong>" & HttpUtility.HtmlEncode(IIf(IsDBNull(dtPatientAdmList.Rows(0)("REGION")), "", dtPatientAdmList.Rows(0)("REGION"))) & "</strong></td>"
                 strhtml += "<td bgcolor='#F5F5F5'></td>"
                 strhtml += "<td><strong></strong></td>"
                 strhtml += "</tr>"
@@ -247,6 +247,7 @@ Public Class EMR_TPRChart
             End If
             Return strhtml
         Catch ex As Exception
+            GenFun.AddToLogFile("Method : " & System.Reflection.MethodBase.GetCurrentMethod().Name & " , Exception: " & ex.Message & " Exception Path : " & HttpContext.Current.Request.RawUrl, ex, "", "")
             Return Nothing
         End Try
     End Function
@@ -319,7 +320,7 @@ Public Class EMR_TPRChart
                 sMeldHtml = sMeldHtml + "</table>"
             End If
             If CreatinineVal <> 0 And BilirubinVal <> 0 And INRVal <> 0 Then
-                Meld = (0.957 * (Math.Log(CreatinineVal)) + 0.378 * (Math.Log(BilirubinVal)) + 1.12 * (Math.Log(INRVal)) + 0.643) * 10
+                Meld = (0.957 * (Math.Log(Math.Max(CreatinineVal, 1))) + 0.378 * (Math.Log(Math.Max(BilirubinVal, 1))) + 1.12 * (Math.Log(Math.Max(INRVal, 1))) + 0.643) * 10
                 Meld = Math.Round(Meld)
                 lblMeld.Text = Meld
             End If
@@ -347,7 +348,7 @@ Public Class EMR_TPRChart
 
 #Region "WebMethods"
 
-    <System.Web.Services.WebMethod()>
+    <System.Web.Services.WebMethod(EnableSession:=True)>
     Public Shared Function TprChartGraph(ByVal paramData As Dictionary(Of String, String)) As String
         Dim _IPVitalSignsBLL As New Cylaza.Mediware.CAS.Domain.IPVitalSignsBLL
         Dim _HospitalBLL As New Cylaza.Mediware.CAS.Domain.HospitalBLL
@@ -414,6 +415,7 @@ Public Class EMR_TPRChart
         Dim PulseState As Integer
         sbTrendline = New Text.StringBuilder
         Dim GenFun As New GenFunction
+        _GenFun.CheckSession()
 
         Try
             '-Step 1-----------------
@@ -498,7 +500,7 @@ Public Class EMR_TPRChart
 
                     GenFun.ConvertToDate(dtv.Rows(0)("VTD_DATE"), sTime1, "dd/MM/yyyy hh:mm:ss tt")
                     GenFun.ConvertToDate(dtv.Rows(dtv.Rows.Count - 1)("VTD_DATE"), eTime1, "dd/MM/yyyy hh:mm:ss tt")
-                    Dim sdate As String = _GenFun.GetDateString(dtv.Rows(0)("VTD_DATE"), "dd/MM/yyyy")
+                    Dim sdate As String = _GenFun.GetDateString(CDate(dtv.Rows(0)("VTD_DATE")).AddHours(-4), "dd/MM/yyyy")
                     Dim edate As String = _GenFun.GetDateString(dtv.Rows(dtv.Rows.Count - 1)("VTD_DATE"), "dd/MM/yyyy")
                     Dim strRangeMonths As String = ""
                     GenFun.ConvertToDate(edate & " 11:59:00 PM", eTime1, "dd/MM/yyyy hh:mm:ss tt")
@@ -507,7 +509,7 @@ Public Class EMR_TPRChart
                     dtV1 = (From s In dtv Select (s.Field(Of Date)("VTD_DATE").Date)).Distinct()
 
                     Dim NoOfHour As Integer
-                    NoOfHour = dtV1.Count() * 24
+                    NoOfHour = ((eTime1.Date - sTime1.Date).Days + 1) * 24
                     Dim cmpdate As Date = sTime1
                     Dim variance As TimeSpan
                     For i As Integer = 1 To NoOfHour
@@ -528,7 +530,7 @@ Public Class EMR_TPRChart
                             sb = sb.Append("<category showLabel='0' Label='" & cmpdate.ToString("hh tt") & "' color='FF4747' />")
                         End If
                         Dim dtAfterHour As New DataTable
-                        Dim temp1Av As Integer = 0
+                        Dim temp1Av As Double = 0
                         Dim pulse3Av As Integer = 0
                         Dim pulse1Av As Integer = 0
                         Dim AfterCompareTime As Date
@@ -556,8 +558,8 @@ Public Class EMR_TPRChart
                                 Dim temp3Av As Integer = 0
                                 '-------Calculate to place data---
                                 If paramData("Temp") = True Then
-                                    If temp1Av >= 33 Then
-                                        temp2Av = (temp1Av - 33) * 10
+                                    If dr("TEMPERATURE") >= 33 Then
+                                        temp2Av = (dr("TEMPERATURE") - 33) * 10
                                         temp3Av = temp2Av + 80
                                     Else
                                         temp3Av = 80
@@ -656,7 +658,7 @@ Public Class EMR_TPRChart
                                         sbTable.AppendLine("</tr>")
 
                                     End If
-                                Else
+                                ElseIf paramData("Temp") = True Then
                                     strTemp += "<set showvalue='0' value='' anchorRadius='0' anchorBorderThickness='0' /> "
                                 End If
 
@@ -673,11 +675,11 @@ Public Class EMR_TPRChart
                                         sbTable.AppendLine("</tr>")
 
                                     End If
-                                Else
+                                ElseIf paramData("Pulse") = True Then
                                     strPulse += "<set showvalue='0' value='' anchorRadius='0' anchorBorderThickness='0' /> "
                                 End If
 
-                                If pulse1Av <> 0 Then
+                                If pulse1Av <> 0 And paramData("Resp") = True Then
                                     strResp = strResp + "<set showvalue='1' displayvalue='" & pulse1Av & "' value='" & pulse1Av & "' anchorRadius='3' anchorBorderThickness='2' /> "
 
                                     If (Not dr("RESP_PANIC_MIN") = 0 Or Not dr("RESP_PANIC_MAX") = 0) AndAlso (Not dr("Respiration") = 0 And (dr("RESPIRATION") < dr("RESP_PANIC_MIN") Or dr("RESPIRATION") > dr("RESP_PANIC_MAX"))) Then
@@ -690,7 +692,7 @@ Public Class EMR_TPRChart
                                         sbTable.AppendLine("</tr>")
 
                                     End If
-                                Else
+                                ElseIf paramData("Resp") = True Then
                                     strResp += "<set showvalue='0' value='' anchorRadius='0' anchorBorderThickness='0' /> "
                                 End If
                                 If paramData("SBP") = True Then
@@ -990,7 +992,7 @@ Public Class EMR_TPRChart
         End Try
     End Function
 
-    <System.Web.Services.WebMethod()>
+    <System.Web.Services.WebMethod(EnableSession:=True)>
     Public Shared Function TprChart(ByVal paramData As Dictionary(Of String, String)) As String
         Dim _IPVitalSignsBLL As New Cylaza.Mediware.CAS.Domain.IPVitalSignsBLL
         Dim _HospitalBLL As New Cylaza.Mediware.CAS.Domain.HospitalBLL
@@ -1026,6 +1028,7 @@ Public Class EMR_TPRChart
         panicTempCell = False
         SettingsBLL = New Cylaza.Mediware.CAS.Domain.SettingsBLL
         HospitalSettingsDto = New Cylaza.Mediware.CAS.Core.HospitalSettingsDto
+        _GenFun.CheckSession()
         HospitalSettingsDto = SettingsBLL.GetHospitalSettings()
         dtVitals = _IPVitalSignsBLL.GetDataForNursingStationVitals(paramData("IpNO"), 100, "")
 
@@ -1096,6 +1099,7 @@ Public Class EMR_TPRChart
                 End If
                 Dim tempC As Double
                 For Each dr As DataRow In dtVitalsFilter.Select("Temperature<>0 or Pulse<>0 or Respiration<>0 or SBP<>0  or DBP<>0 or SPO2<>0 or PCO2<>0 or ETCO2<>0 or HCO3<>0 or CVP<>0 or RBS<>0", "VTD_DATE")
+                    tempC = 0
                     If HospitalSettingsDto.DefaultUnitOfTemp = "F" Then
                         If Not dr("TEMPERATURE") = 0 Then
                             tempC = CDbl(dr("FarenHeat"))

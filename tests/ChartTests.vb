@@ -35,6 +35,21 @@ Public Class ChartTests
         Dim all As String = EMR_TPRChart.TprChart(NewParamData("PR", "", "", "Temp"))
         Assert.Contains("<category Label='12/12/2026 08:00:00 AM'/>", all)
         Assert.DoesNotContain("|", all)
+
+        Dim paramData As Dictionary(Of String, String) = NewParamData("PNOTES", "10/12/2026", "11/12/2026", "Temp")
+        Dim context As HttpContext = NewContext("", New StringWriter(), Nothing)
+        Try
+            EMR_TPRChart.TprChart(paramData)
+        Catch ex As ThreadAbortException
+            Thread.ResetAbort()
+        End Try
+        Assert.Equal(302, context.Response.StatusCode)
+
+        FillDatabase(Readings & "UPDATE HospitalSettings SET DefaultUnitOfTemp = 'F'; UPDATE VitalPanicLimits SET TEMP_PANIC_MIN = 95, TEMP_PANIC_MAX = 100.4;" &
+                     "INSERT INTO IPVitalSigns (IP_NO, VTD_DATE, Pulse) VALUES ('IP2', '2026-12-10 16:00:00', 90);")
+        parts = EMR_TPRChart.TprChart(NewParamData("PNOTES", "10/12/2026", "11/12/2026", "Temp")).Split("|"c)
+        Assert.Contains("<dataset seriesName='Temperature(F)' color='66FF33'><set value='99' /> <set value='101.5' /> <set value='' /> </dataset>", parts(0))
+        Assert.DoesNotContain("04:00:00 PM", parts(1))
     End Sub
 
     <Fact>
@@ -44,11 +59,19 @@ Public Class ChartTests
         Assert.StartsWith("<graph ", parts(0))
         Assert.Matches("^<graph [^>]*><categories><category showLabel='0' Label='04 [aA][mM]'", parts(0))
         Assert.Equal(24, Text.RegularExpressions.Regex.Matches(parts(0), "<category showLabel='0'").Count)
-        Assert.Contains("<set displayvalue='37' showvalue='1' value='120' anchorRadius='3' anchorBorderThickness='2' />", parts(0))
+        Assert.Contains("<set displayvalue='37.2' showvalue='1' value='122' anchorRadius='3' anchorBorderThickness='2' />", parts(0))
         Assert.Contains("<set showvalue='1' displayvalue='88' value='58' anchorRadius='3' anchorBorderThickness='2' />", parts(0))
         Assert.Contains("<line displayvalue='TEMP' startvalue='210'", parts(0))
         Assert.EndsWith("</styles></graph>", parts(0))
         Assert.Contains("<td><b style='color:red;'>126</b> (/min)</td>", parts(1))
+
+        ' A reading before 4 AM and days apart are on the grid, the temperature in F placed on the scale in C.
+        FillDatabase(Readings & "UPDATE HospitalSettings SET DefaultUnitOfTemp = 'F';" &
+                     "INSERT INTO IPVitalSigns (IP_NO, VTD_DATE, Temperature, Pulse) VALUES ('IP2', '2026-12-10 02:30:00', 36.5, 70);")
+        Dim graph As String = EMR_TPRChart.TprChartGraph(NewParamData("PNOTES", "10/12/2026", "12/12/2026", "Temp"))
+        Assert.Equal(96, Text.RegularExpressions.Regex.Matches(graph, "<category showLabel='0'").Count)
+        Assert.Contains("<set displayvalue='97.7' showvalue='1' value='115' ", graph)
+        Assert.Contains("<set displayvalue='98.2' showvalue='1' value='118' ", graph)
     End Sub
 
     <Fact>

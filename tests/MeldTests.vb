@@ -33,8 +33,9 @@ Public Class MeldTests
         Assert.Contains("<span id=""lblMeld"" class=""MeldScore"">27</span>", html)
         Assert.Contains("$('#lblMeld,#lblMeldNA').css({'background-color':'rgb(255, 64, 8)'});", html)
 
-        FillDatabase(Results("1.0", "1.0", "1.0"))
+        FillDatabase(Results("0.5", "0.8", "1.0"))
         html = ProcessPage(Query)
+        Assert.Contains("<span id=""lblMeld"" class=""MeldScore"">6</span>", html)
         Assert.Contains("$('#DivMeld').hide();", html)
         Assert.DoesNotContain("$('#DivMELDDet').show();", html)
 

@@ -9,9 +9,11 @@ Public Class PageTests
 
     <Fact>
     Public Sub PrintableChartShowsHospitalPatientAndChartOfTheAdmission()
-        FillDatabase(Patient)
+        FillDatabase(Patient.Replace("'22 Park Street'", "'22 <b>Park</b> Street'").Replace("'Kerala'", "NULL"))
         Dim html As String = ProcessPage("CallFrom=PR&IpNo=IP2&PT_NO=P1&AdmitDate=10/12/2026")
         Assert.Contains("City General Hospital", html)
+        Assert.Contains("<strong>22 &lt;b&gt;Park&lt;/b&gt; Street</strong>", html)
+        Assert.Contains("<strong>Ernakulam</strong>", html)
         Assert.Contains("14 Harbour Road, Kochi<br/>Phone : 0484 2345678, Email : info@citygeneral.example", html)
         Assert.Contains("<strong>John Mathew</strong>", html)
         Assert.Contains("<strong>14/03/1970</strong>", html)
