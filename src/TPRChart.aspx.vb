@@ -505,8 +505,6 @@ Public Class EMR_TPRChart
                     Dim strRangeMonths As String = ""
                     GenFun.ConvertToDate(edate & " 11:59:00 PM", eTime1, "dd/MM/yyyy hh:mm:ss tt")
                     GenFun.ConvertToDate(sdate & " 04:00:00 AM", sTime1, "dd/MM/yyyy hh:mm:ss tt")
-                    Dim dtV1 = (From s In dtv Select (s.Field(Of Date)("VTD_DATE").Date)).Distinct()
-                    dtV1 = (From s In dtv Select (s.Field(Of Date)("VTD_DATE").Date)).Distinct()
 
                     Dim NoOfHour As Integer
                     NoOfHour = ((eTime1.Date - sTime1.Date).Days + 1) * 24
