@@ -387,7 +387,6 @@ Public Class EMR_TPRChart
         Dim sRow As String
         Dim lastHour As Date
         Dim refHour As Integer
-        Dim StartHour As Integer
         Dim startMin As Integer
         dtVitalsFilter = New DataTable
         sbTable = New Text.StringBuilder
@@ -930,7 +929,7 @@ Public Class EMR_TPRChart
 
 
                     Next
-                    StartHour = 33
+                    startTemp = 33
                     endTemp = 45
                     cnt = 1
                     TempState = 80
@@ -945,7 +944,7 @@ Public Class EMR_TPRChart
                     sLegendRef += "<line displayvalue='PULSE_______' startvalue='210' color='#D3471B' showOnTop='1' Thickness='0'  isTrendZone='1'  showbelow='0' valueonright='0'/>"
                     sLegendRef += "<line displayvalue='RESP' startvalue='70' color='#3399FF' showOnTop='1' Thickness='1'  isTrendZone='1'  showbelow='0' valueonright='0'/>"
 
-                    For r As Integer = StartHour To endTemp
+                    For r As Integer = startTemp To endTemp
                         sLegendRef += "<line displayvalue='" & r & " ' startvalue='" & TempState & "' color='#6D940A' showOnTop='1' Thickness='1'  isTrendZone='1' showbelow='0' valueonright='0'/>"
                         TempState = TempState + 10
                     Next
