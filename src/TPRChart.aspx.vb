@@ -529,7 +529,7 @@ Public Class EMR_TPRChart
                         Dim dtAfterHour As New DataTable
                         Dim temp1Av As Double = 0
                         Dim pulse3Av As Integer = 0
-                        Dim pulse1Av As Integer = 0
+                        Dim respAv As Integer = 0
                         Dim AfterCompareTime As Date
 
                         AfterCompareTime = cmpdate.AddHours(1)
@@ -547,7 +547,7 @@ Public Class EMR_TPRChart
 
                                 pulse3Av = dr("Pulse")
 
-                                pulse1Av = dr("Respiration")
+                                respAv = dr("Respiration")
                                 Dim pulse2Av As Integer = 0
                                 Dim pulse23Av As Integer = 0
                                 Dim EndPulseAv As Integer = 0
@@ -676,8 +676,8 @@ Public Class EMR_TPRChart
                                     strPulse += "<set showvalue='0' value='' anchorRadius='0' anchorBorderThickness='0' /> "
                                 End If
 
-                                If pulse1Av <> 0 And paramData("Resp") = True Then
-                                    strResp = strResp + "<set showvalue='1' displayvalue='" & pulse1Av & "' value='" & pulse1Av & "' anchorRadius='3' anchorBorderThickness='2' /> "
+                                If respAv <> 0 And paramData("Resp") = True Then
+                                    strResp = strResp + "<set showvalue='1' displayvalue='" & respAv & "' value='" & respAv & "' anchorRadius='3' anchorBorderThickness='2' /> "
 
                                     If (Not dr("RESP_PANIC_MIN") = 0 Or Not dr("RESP_PANIC_MAX") = 0) AndAlso (Not dr("Respiration") = 0 And (dr("RESPIRATION") < dr("RESP_PANIC_MIN") Or dr("RESPIRATION") > dr("RESP_PANIC_MAX"))) Then
 
