@@ -383,11 +383,8 @@ Public Class EMR_TPRChart
         Dim sLegend As String = ""
         Dim sLegendRef As String = ""
         Dim hournumerator As Integer
-        Dim hourdenominator As Integer
-        Dim sRow As String
         Dim lastHour As Date
         Dim refHour As Integer
-        Dim startMin As Integer
         dtVitalsFilter = New DataTable
         sbTable = New Text.StringBuilder
         panicPulseCell = False
@@ -395,23 +392,12 @@ Public Class EMR_TPRChart
         SettingsBLL = New Cylaza.Mediware.CAS.Domain.SettingsBLL
         HospitalSettingsDto = New Cylaza.Mediware.CAS.Core.HospitalSettingsDto
 
-        Dim pulse1 As Integer
-        Dim pulse2 As Integer
-        Dim pulse3 As Integer
-        Dim temp1 As Integer
-        Dim temp2 As Integer
-
-        Dim STime As DateTime
-        Dim ETime As DateTime
-        Dim CurrentTime As Date
-        Dim RowIndex As Integer
         Dim start As Integer = 10
         Dim [end] As Integer = 60
         Dim startTemp As Integer
         Dim endTemp As Integer
         Dim cnt As Integer
         Dim TempState As Integer
-        Dim PulseState As Integer
         sbTrendline = New Text.StringBuilder
         Dim GenFun As New GenFunction
         _GenFun.CheckSession()
@@ -993,7 +979,7 @@ Public Class EMR_TPRChart
     Public Shared Function TprChart(ByVal paramData As Dictionary(Of String, String)) As String
         Dim _IPVitalSignsBLL As New Cylaza.Mediware.CAS.Domain.IPVitalSignsBLL
         Dim _HospitalBLL As New Cylaza.Mediware.CAS.Domain.HospitalBLL
-        Dim dt, dtSpo2, dtVitals As DataTable
+        Dim dtVitals As DataTable
         Dim dtVitalsFilter As DataTable
         Dim sb As New Text.StringBuilder
         Dim sbTable As Text.StringBuilder
